@@ -216,6 +216,18 @@ Partial Class passwords_shared_viewpendingaccessrequests
 
     End Sub
 
+    Protected Sub RadGrid_ItemDataBound(ByVal sender As Object, ByVal e As Telerik.Web.UI.GridItemEventArgs) Handles RadGrid1.ItemDataBound, RadGrid2.ItemDataBound
+
+        ' The row menus' items carry the row's AccessRequestID, for RadMenu1_ItemClick and RadMenu2_ItemClick
+        If TypeOf e.Item Is GridDataItem Then
+            Dim menu As RadMenu = CType(e.Item.FindControl(If(sender Is RadGrid1, "RadMenu1", "RadMenu2")), RadMenu)
+            For Each item As RadMenuItem In menu.Items(0).Items
+                item.Value = DataBinder.Eval(e.Item.DataItem, "AccessRequestID").ToString
+            Next
+        End If
+
+    End Sub
+
     Private Sub RadGrid2_NeedDataSource(ByVal sender As Object, ByVal e As Telerik.Web.UI.GridNeedDataSourceEventArgs) Handles RadGrid2.NeedDataSource
 
         RadGrid2.DataSource = PasswordList.QueryMyPendingAccessRequests(Session("UserID"))

@@ -11,6 +11,7 @@ Imports Telerik.Web.UI
 Namespace ASP
 Public Class passwords_shared_viewpendingaccessrequests_aspx
     Inherits Global.passwords_shared_viewpendingaccessrequests
+    Implements System.Web.SessionState.IRequiresSessionState
 
     Private Const ScriptBeforeClientId As String = "
         <script>
@@ -74,20 +75,6 @@ Public Class passwords_shared_viewpendingaccessrequests_aspx
         }
     </script>
     "
-
-    Protected WithEvents Image2 As Global.System.Web.UI.WebControls.Image
-
-    Protected WithEvents Image3 As Global.System.Web.UI.WebControls.Image
-
-    Protected WithEvents Image1 As Global.System.Web.UI.WebControls.Image
-
-    Protected WithEvents PopUpMessage As Global.System.Web.UI.HtmlControls.HtmlGenericControl
-
-    Protected WithEvents Head1 As Global.System.Web.UI.HtmlControls.HtmlHead
-
-    Protected WithEvents litHead As Global.System.Web.UI.WebControls.Literal
-
-    Protected WithEvents form1 As Global.System.Web.UI.HtmlControls.HtmlForm
 
     Public Sub New()
         Me.AppRelativeVirtualPath = "~/passwords/shared/viewpendingaccessrequests.aspx"
