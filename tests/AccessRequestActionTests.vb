@@ -36,11 +36,13 @@ Public Class ApproveRequestTests
         Dim requester As String = Site.NewUser("Bob", "")
         Dim listID As Long = Site.NewList(approver)
         Dim request As Long = Site.NewRequest(requester, listID, Site.PasswordOf(listID), "M", 1)
+        Site.Sql("UPDATE AccessRequests SET AccessExpiresAt = '2027-02-01 17:00:00' WHERE AccessRequestID = ?", request)
         Dim browser As New Site()
 
         browser.ClickRowMenu(browser.SignIn(approver), "RadGrid1", Site.ReasonOf(request), "Approve Request")
 
         Assert.Equal("M", Site.Sql("SELECT Permissions FROM PasswordPermissions WHERE PasswordID = ? AND UserID = ?", Site.PasswordOf(listID), requester))
+        Assert.Equal(New DateTime(2027, 2, 1, 17, 0, 0), Site.Sql("SELECT ExpiresAt FROM PasswordPermissions WHERE PasswordID = ? AND UserID = ?", Site.PasswordOf(listID), requester))
         Assert.Null(Site.Sql("SELECT Permissions FROM PasswordListPermissions WHERE UserID = ?", requester))
         Assert.Equal(0L, Site.Sql("SELECT COUNT(*) FROM AccessRequests WHERE AccessRequestID = ?", request))
         Assert.Equal(1L, AuditCount("Access to Password Approved", listID, "approved 'Modify' to the Password 'Root' in Password List 'Servers'"))

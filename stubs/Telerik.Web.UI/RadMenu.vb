@@ -76,6 +76,7 @@ Namespace Telerik.Web.UI
                 End If
                 writer.WriteEncodedText(item.Text)
                 writer.RenderEndTag()
+                writer.Write(" ")
                 RenderItems(writer, item.Items, path & ":")
             Next
         End Sub
