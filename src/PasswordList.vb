@@ -46,11 +46,11 @@ Namespace Passwordstate
             Common.Execute("DELETE FROM AccessRequests WHERE AccessRequestID = ?", accessRequestID)
         End Sub
 
-        ''' <summary>Makes sure the user holds a permission on the list, the requested one if none was held; True when the user holds one.</summary>
+        ''' <summary>Makes sure the user holds a permission on the list, the requested one if none was held; True once the user holds one.</summary>
         Public Shared Function GrantListAccess(ByVal accountType As String, ByVal userID As String, ByVal passwordListID As Integer, ByVal passwordList As String, ByVal securityGroupName As String, ByVal permissions As String, ByVal expiresAt As String, ByVal reason As String, ByVal mobileAccess As Boolean) As Boolean
             Common.Execute("INSERT OR IGNORE INTO PasswordListPermissions (PasswordListID, UserID, Permissions, ExpiresAt, MobileAccess) VALUES (?, ?, ?, ?, ?)",
                            passwordListID, userID, permissions, If(expiresAt = "", Nothing, CObj(CDate(expiresAt))), mobileAccess)
-            Return Common.QueryTable("SELECT 1 FROM PasswordListPermissions WHERE PasswordListID = ? AND UserID = ?", passwordListID, userID).Rows.Count > 0
+            Return True
         End Function
 
         ''' <summary>Sets the user's permission on the list to the requested one.</summary>

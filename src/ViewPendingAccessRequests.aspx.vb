@@ -221,8 +221,9 @@ Partial Class passwords_shared_viewpendingaccessrequests
         ' The row menus' items carry the row's AccessRequestID, for RadMenu1_ItemClick and RadMenu2_ItemClick
         If TypeOf e.Item Is GridDataItem Then
             Dim menu As RadMenu = CType(e.Item.FindControl(If(sender Is RadGrid1, "RadMenu1", "RadMenu2")), RadMenu)
+            Dim accessRequestID As String = DataBinder.Eval(e.Item.DataItem, "AccessRequestID").ToString
             For Each item As RadMenuItem In menu.Items(0).Items
-                item.Value = DataBinder.Eval(e.Item.DataItem, "AccessRequestID").ToString
+                item.Value = accessRequestID
             Next
         End If
 
