@@ -21,6 +21,8 @@ Public Class ViewPendingAccessRequestsTests
         Dim mine As String = Site.GridOf(page, "RadGrid2")
         Assert.Contains(Site.ReasonOf(ownRequest), mine)
         Assert.DoesNotContain(Site.ReasonOf(request), mine)
+        ' Sorting closes open row editors through the grid that the page's script looks up.
+        Assert.Contains("$find(""RadGrid1"")", page)
 
         ' A user with no culture of their own sees the site's (en-US).
         Assert.Contains("12/15/2026 2:30:00 PM", Site.GridOf(New Site().SignIn(cultureless), "RadGrid1"))

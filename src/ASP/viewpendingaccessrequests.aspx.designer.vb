@@ -21,12 +21,12 @@ Public Class passwords_shared_viewpendingaccessrequests_aspx
         function OnRequestStart(sender, args) {
 
             // Don't want our Page_ArrayValidation() function running for these events
-            if (args.get_eventTarget().indexOf(""ExportToExcelButton"") == -1 &&
-                args.get_eventTarget().indexOf(""ExportToCSVButton"") == -1 &&
-                args.get_eventTarget().indexOf(""ArchiveSelectedButton"") == -1 &&
-                args.get_eventTarget().indexOf(""UnArchiveSelectedButton"") == -1 &&
-                args.get_eventTarget().indexOf(""ExportToWord"") == -1 &&
-                args.get_eventTarget().indexOf(""ExportToPDF"") == -1) 
+            if (args.get_eventTarget().indexOf(""ExportToExcelButton"") != -1 ||
+                args.get_eventTarget().indexOf(""ExportToCSVButton"") != -1 ||
+                args.get_eventTarget().indexOf(""ArchiveSelectedButton"") != -1 ||
+                args.get_eventTarget().indexOf(""UnArchiveSelectedButton"") != -1 ||
+                args.get_eventTarget().indexOf(""ExportToWord"") != -1 ||
+                args.get_eventTarget().indexOf(""ExportToPDF"") != -1) 
                args.set_enableAjax(false);
         }
 
@@ -67,7 +67,7 @@ Public Class passwords_shared_viewpendingaccessrequests_aspx
             $(""tr"").removeAttr(""class""); // Clear all classes and styling from the tr
             // Next add a striped background for those who have itemstyle removed
             $('#ctl00_ctl00_cphMain_cphBody_ctl00_RadGrid1_ctl00 tbody tr:even').addClass('rgRow');
-            $('#ctl00_ctl00_cphMain_cphBody_ctl00_RadGrid1_ctl00 tbody tr:odd').addClass('rgRow');
+            $('#ctl00_ctl00_cphMain_cphBody_ctl00_RadGrid1_ctl00 tbody tr:odd').addClass('rgAltRow');
             $(""div#makeStrip"").remove();
 
             // Try add a row to make it look striped
@@ -142,7 +142,7 @@ Public Class passwords_shared_viewpendingaccessrequests_aspx
 
     Private Sub RenderRadCodeBlock1(writer As HtmlTextWriter, parameterContainer As Control)
         writer.Write(ScriptBeforeClientId)
-        writer.Write(RadAjaxManager1.ClientID)
+        writer.Write(RadGrid1.ClientID)
         writer.Write(ScriptAfterClientId)
     End Sub
 
