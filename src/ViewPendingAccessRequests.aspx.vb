@@ -10,9 +10,6 @@ Imports Passwordstate
 Partial Class passwords_shared_viewpendingaccessrequests
     Inherits System.Web.UI.Page
 
-    Public Sub New()
-    End Sub
-
     Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
 
         If Not Page.IsPostBack Then
@@ -29,7 +26,7 @@ Partial Class passwords_shared_viewpendingaccessrequests
 
     Protected Sub RadMenu2_ItemClick(ByVal sender As Object, ByVal e As Telerik.Web.UI.RadMenuEventArgs)
 
-        Dim parameters As String = e.Item.Value.ToString()
+        Dim parameters As String = e.Item.Value
         Dim arrParameters As String() = parameters.Split(New Char() {"¿"c})
         Dim displayMessage As String
 
@@ -43,7 +40,7 @@ Partial Class passwords_shared_viewpendingaccessrequests
                 RadGrid2.Rebind()
 
                 displayMessage = "displayPopupMessage('Access Request Successfully Deleted');"
-                ScriptManager.RegisterStartupScript(Me, Me.GetType, "runJavaScript", displayMessage.ToString, True)
+                ScriptManager.RegisterStartupScript(Me, Me.GetType, "runJavaScript", displayMessage, True)
 
         End Select
 
@@ -51,7 +48,7 @@ Partial Class passwords_shared_viewpendingaccessrequests
 
     Protected Sub RadMenu1_ItemClick(ByVal sender As Object, ByVal e As Telerik.Web.UI.RadMenuEventArgs)
 
-        Dim parameters As String = e.Item.Value.ToString()
+        Dim parameters As String = e.Item.Value
         Dim arrParameters As String() = parameters.Split(New Char() {"¿"c})
         Dim displayMessage As String
         Dim auditDetail As String
@@ -60,7 +57,7 @@ Partial Class passwords_shared_viewpendingaccessrequests
         Dim ConvertedPermissions As String = ""
 
         Dim dr As DataRow
-        Dim dt As New DataTable
+        Dim dt As DataTable
 
         dt = PasswordList.QueryPendingAccessRequest(arrParameters(0))
 
@@ -68,7 +65,7 @@ Partial Class passwords_shared_viewpendingaccessrequests
             RadGrid1.Rebind()
             RadGrid2.Rebind()
             displayMessage = "displayPopupMessage('It appears the Access Request has already been processed');"
-            ScriptManager.RegisterStartupScript(Me, Me.GetType, "runJavaScript", displayMessage.ToString, True)
+            ScriptManager.RegisterStartupScript(Me, Me.GetType, "runJavaScript", displayMessage, True)
         Else
 
             For Each dr In dt.Rows
@@ -142,7 +139,7 @@ Partial Class passwords_shared_viewpendingaccessrequests
                         RadGrid2.Rebind()
 
                         displayMessage = "displayPopupMessage('Access Request Successfully Approved');"
-                        ScriptManager.RegisterStartupScript(Me, Me.GetType, "runJavaScript", displayMessage.ToString, True)
+                        ScriptManager.RegisterStartupScript(Me, Me.GetType, "runJavaScript", displayMessage, True)
 
                     Case "Deny Request"
 
@@ -188,7 +185,7 @@ Partial Class passwords_shared_viewpendingaccessrequests
         RadGrid1.Rebind()
 
         Dim setURL As String = "top.updatePendingAccessRequestsCount('" & Session("AccessRequestCount") & "');"
-        ScriptManager.RegisterStartupScript(Me, Me.GetType, "viewAccessRequest", setURL.ToString, True)
+        ScriptManager.RegisterStartupScript(Me, Me.GetType, "viewAccessRequest", setURL, True)
 
     End Sub
 
