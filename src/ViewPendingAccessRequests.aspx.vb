@@ -184,8 +184,8 @@ Partial Class passwords_shared_viewpendingaccessrequests
         RadGrid1.MasterTableView.GroupByExpressions.Clear()
         RadGrid1.Rebind()
 
-        Dim setURL As String = "top.updatePendingAccessRequestsCount('" & Session("AccessRequestCount") & "');"
-        ScriptManager.RegisterStartupScript(Me, Me.GetType, "viewAccessRequest", setURL, True)
+        Dim updateCountScript As String = "top.updatePendingAccessRequestsCount('" & Session("AccessRequestCount") & "');"
+        ScriptManager.RegisterStartupScript(Me, Me.GetType, "viewAccessRequest", updateCountScript, True)
 
     End Sub
 
