@@ -512,7 +512,7 @@ Public Class passwords_shared_viewpendingaccessrequests_aspx
     Public Sub BindPasswordListImage(sender As Object, e As EventArgs)
         Dim listImage As WebControls.Image = DirectCast(sender, WebControls.Image)
         Dim bindingItem As GridItem = DirectCast(listImage.BindingContainer, GridItem)
-        listImage.ImageUrl = Convert.ToString(IIf(Not (HttpUtility.HtmlEncode(DataBinder.Eval(bindingItem.DataItem, "ImageFileName").ToString()) = ""), "~/images/lookupimages/" & HttpUtility.HtmlEncode(DataBinder.Eval(bindingItem.DataItem, "ImageFileName").ToString()), "~/images/bullet_key.png"), CultureInfo.CurrentCulture)
+        listImage.ImageUrl = Convert.ToString(IIf(HttpUtility.HtmlEncode(DataBinder.Eval(bindingItem.DataItem, "ImageFileName").ToString()) = "", "~/images/bullet_key.png", "~/images/lookupimages/" & HttpUtility.HtmlEncode(DataBinder.Eval(bindingItem.DataItem, "ImageFileName").ToString())), CultureInfo.CurrentCulture)
     End Sub
 
     Public Sub BindTreePath(sender As Object, e As EventArgs)
