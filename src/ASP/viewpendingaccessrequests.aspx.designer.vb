@@ -259,9 +259,9 @@ Public Class passwords_shared_viewpendingaccessrequests_aspx
         columns.Add(BuildTextColumn("PasswordUserName", "UserName"))
         columns.Add(BuildTextColumn("Description", "Description"))
         columns.Add(BuildTextColumn("Reason", "Reason"))
-        columns.Add(BuildCountColumn("Permissions", "Permissions", 80.0))
-        columns.Add(BuildCountColumn("NoApprovers", "No. of Approvers", 145.0))
-        columns.Add(BuildCountColumn("ApprovalCount", "Approval Count", 110.0))
+        columns.Add(BuildCenteredColumn("Permissions", "Permissions", 80.0))
+        columns.Add(BuildCenteredColumn("NoApprovers", "No. of Approvers", 145.0))
+        columns.Add(BuildCenteredColumn("ApprovalCount", "Approval Count", 110.0))
         columns.Add(BuildAccessPeriodColumn("AccessCommencesAt", "Commences At"))
         columns.Add(BuildAccessPeriodColumn("AccessExpiresAt", "Expires At"))
         ApplyGridClientSettings(grid)
@@ -283,9 +283,9 @@ Public Class passwords_shared_viewpendingaccessrequests_aspx
         columns.Add(BuildTextColumn("PasswordUserName", "UserName"))
         columns.Add(BuildTextColumn("Description", "Description"))
         columns.Add(BuildTextColumn("Reason", "Reason"))
-        columns.Add(BuildCountColumn("Permissions", "Permissions", 80.0))
-        columns.Add(BuildCountColumn("NoApprovers", "No. of Approvers", 145.0))
-        columns.Add(BuildCountColumn("ApprovalCount", "Approval Count", 110.0))
+        columns.Add(BuildCenteredColumn("Permissions", "Permissions", 80.0))
+        columns.Add(BuildCenteredColumn("NoApprovers", "No. of Approvers", 145.0))
+        columns.Add(BuildCenteredColumn("ApprovalCount", "Approval Count", 110.0))
         columns.Add(BuildAccessPeriodColumn("AccessCommencesAt", "Commences At"))
         columns.Add(BuildAccessPeriodColumn("AccessExpiresAt", "Expires At"))
         ApplyGridClientSettings(grid)
@@ -532,7 +532,7 @@ Public Class passwords_shared_viewpendingaccessrequests_aspx
         Return column
     End Function
 
-    Private Function BuildCountColumn(fieldName As String, headerText As String, headerWidth As Double) As GridTemplateColumn
+    Private Function BuildCenteredColumn(fieldName As String, headerText As String, headerWidth As Double) As GridTemplateColumn
         Dim column As New GridTemplateColumn()
         column.ItemTemplate = BuildEncodedFieldTemplate(fieldName)
         column.DataField = fieldName
